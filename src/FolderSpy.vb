@@ -137,11 +137,13 @@ Public Class FolderSpy
             Dim folder As String = txt_watchpath.Text
             Dim foldlen As Long = txt_watchpath.Text.Length
             ' The log name comes from the path with separators turned into dashes:
-            ' "C:\Daten\Bilder" gives "Daten-Bilder", "\\srv\share" gives "srv-share", and a drive
-            ' root "D:\" gives "D".
-            folder = Replace(folder, "\", "-")
+            ' "C:\Daten\Bilder" gives "Daten-Bilder", "\\srv\share" gives "srv-share", a drive
+            ' root "D:\" gives "D", and "/srv/data/watch" gives "srv-data-watch".
+            folder = Replace(Replace(folder, "\", "-"), "/", "-")
             If Mid(folder, 1, 2) = "--" Then
                 folder = Mid(folder, 3, foldlen)
+            ElseIf Mid(folder, 1, 1) = "-" Then
+                folder = Mid(folder, 2, foldlen)
             ElseIf Len(folder) = 3 Then
                 folder = Mid(folder, 1, 1)
             Else

@@ -34,6 +34,7 @@ Public Class FolderSpy
         End If
         chk_recurse.Enabled = False
         btn_beobachten.Enabled = False
+        btn_hwatch.Enabled = False
         btn_stop.Enabled = True
         btn_browse.Enabled = False
         If hidden = 1 Then
@@ -93,6 +94,7 @@ Public Class FolderSpy
         ' The watcher is only paused here; the next start creates a new one.
         watchfolder.EnableRaisingEvents = False
         btn_beobachten.Enabled = True
+        btn_hwatch.Enabled = True
         btn_stop.Enabled = False
         btn_browse.Enabled = True
         chk_recurse.Enabled = True
@@ -110,6 +112,7 @@ Public Class FolderSpy
             btn_stop.Enabled = False
             txt_folderakt.Text = ""
         End If
+        FilePath.Dispose()
     End Sub
 
     Private Sub FolderSpy_Load(ByVal sender As System.Object, ByVal evnt As System.EventArgs) Handles MyBase.Load

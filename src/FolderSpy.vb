@@ -101,18 +101,18 @@ Public Class FolderSpy
     End Sub
 
     Private Sub btn_browse_Click(ByVal sender As System.Object, ByVal evnt As System.EventArgs) Handles btn_browse.Click
-        Dim FilePath As Object = New Windows.Forms.FolderBrowserDialog
-        FilePath.ShowDialog()
+        Dim dialog As New Windows.Forms.FolderBrowserDialog
+        dialog.ShowDialog()
         ' Cancelling the dialog leaves a path that fails this check, so nothing changes.
-        If IO.Directory.Exists(FilePath.SelectedPath) Then
-            txt_watchpath.Text = FilePath.SelectedPath
-            Microsoft.Win32.Registry.SetValue("HKEY_CURRENT_USER\Software\BRITETRO\calbeLia", "Quelle", FilePath.SelectedPath)
+        If IO.Directory.Exists(dialog.SelectedPath) Then
+            txt_watchpath.Text = dialog.SelectedPath
+            Microsoft.Win32.Registry.SetValue("HKEY_CURRENT_USER\Software\BRITETRO\calbeLia", "Quelle", dialog.SelectedPath)
             btn_beobachten.Enabled = True
             btn_hwatch.Enabled = True
             btn_stop.Enabled = False
             txt_folderakt.Text = ""
         End If
-        FilePath.Dispose()
+        dialog.Dispose()
     End Sub
 
     Private Sub FolderSpy_Load(ByVal sender As System.Object, ByVal evnt As System.EventArgs) Handles MyBase.Load
